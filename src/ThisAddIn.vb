@@ -1003,6 +1003,7 @@ Partial Public Class ThisAddIn
                 AddTrace("Explorer can not be initialized")
             Else
                 AddTrace("Explorer initialized")
+                AddHandler CType(_mainExplorer, Outlook.ExplorerEvents_10_Event).Close, AddressOf myExplorer_Close
             End If
 
             tmpWaitingDialog.Label1.Refresh()
@@ -1197,6 +1198,34 @@ Partial Public Class ThisAddIn
         tmpWaitingDialog.Close()
         tmpWaitingDialog = Nothing
         On Error GoTo 0
+    End Sub
+
+    ''' <summary>
+    ''' A meeting kept in _meetingColl has its Open, Close and Send events joined to OnOpen,
+    ''' OnClose and OnSend until it leaves the collection.
+    ''' </summary>
+    Private Sub _meetingColl_Added(ByVal sender As Object, ByVal e As AppointmentCollection(Of Outlook.AppointmentItem).EventArgs(Of Outlook.AppointmentItem)) Handles _meetingColl.Added
+        Dim _events As Outlook.ItemEvents_10_Event = e.Item
+        AddHandler _events.Open, AddressOf OnOpen
+        AddHandler _events.Close, AddressOf OnClose
+        AddHandler _events.Send, AddressOf OnSend
+    End Sub
+
+    Private Sub _meetingColl_Removed(ByVal sender As Object, ByVal e As AppointmentCollection(Of Outlook.AppointmentItem).EventArgs(Of Outlook.AppointmentItem)) Handles _meetingColl.Removed
+        RemoveMeetingHandlers(e.Item)
+    End Sub
+
+    Private Sub _meetingColl_Cleared(ByVal sender As Object, ByVal e As System.EventArgs) Handles _meetingColl.Cleared
+        ' Cleared is raised while the items are still in the collection.
+        For Each _meeting As Outlook.AppointmentItem In _meetingColl
+            RemoveMeetingHandlers(_meeting)
+        Next
+    End Sub
+
+    Private Sub RemoveMeetingHandlers(ByVal _events As Outlook.ItemEvents_10_Event)
+        RemoveHandler _events.Open, AddressOf OnOpen
+        RemoveHandler _events.Close, AddressOf OnClose
+        RemoveHandler _events.Send, AddressOf OnSend
     End Sub
 
     Private Sub OnOpen(ByRef Cancel As Boolean)

@@ -40,6 +40,7 @@ Public Class AddInTests
         Assert.Null(started.Toolbar())
         Assert.Equal(0, toolbar.Controls.Count)
         Assert.Equal(0, popup.Controls.Count)
+        Assert.Contains("Explorer is closed", started.Log())
         Assert.Contains("Shut down application End", started.Log())
     End Sub
 

@@ -52,4 +52,17 @@ Friend Class StartedAddIn
         Next
         Return controls.OfType(Of CommandBarButton)().Single(Function(b) b.Caption.Trim = caption)
     End Function
+
+    ''' <summary>
+    ''' The stand-in's open item window, or Nothing.
+    ''' </summary>
+    Public Shared Function ItemWindow() As Form
+        Return Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.GetType().Name = "ItemWindow")
+    End Function
+
+    Public Shared Sub Click(ByVal window As Control, ByVal text As String)
+        For Each child As Control In window.Controls
+            If TypeOf child Is Button AndAlso child.Text = text Then CType(child, Button).PerformClick() Else Click(child, text)
+        Next
+    End Sub
 End Class

@@ -265,7 +265,10 @@ Public Class frmOptions
             Try
 
                 AddTrace("Trying to get data from ELDALIO")
-                _dataSet.ReadXml(GetURLDataBin(DefaultURL), XmlReadMode.Auto)
+                ' Closing the response once read frees its connection: only two may be open to the service at a time.
+                Using _response As IO.Stream = GetURLDataBin(DefaultURL)
+                    _dataSet.ReadXml(_response, XmlReadMode.Auto)
+                End Using
                 AddTrace("Data received from ELDALIO")
 
                 If _dataSet.Tables.Contains("ERROR") Then

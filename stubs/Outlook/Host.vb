@@ -75,7 +75,7 @@ Namespace Microsoft.Office.Interop.Outlook
             _loaded = loaded
             Text = "Outlook (stand-in)"
             Size = New Drawing.Size(900, 600)
-            Dim folders As New SplitContainer With {.Dock = DockStyle.Fill}
+            Dim folders As New SplitContainer With {.Dock = DockStyle.Fill, .Orientation = Orientation.Horizontal}
             folders.Panel1.Controls.Add(_calendar)
             folders.Panel1.Controls.Add(New Label With {.Text = "Calendar", .Dock = DockStyle.Top})
             folders.Panel2.Controls.Add(_sentItems)

@@ -20,21 +20,14 @@ Namespace Microsoft.Office.Core
 
         Private ReadOnly _bars As New List(Of CommandBar)
 
-        ''' <summary>
-        ''' Counts every change to any bar or control, so the window knows when to show them again.
-        ''' </summary>
-        Friend Shared Version As Integer
-
         Public Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal Position As Object = Nothing, Optional ByVal MenuBar As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBar
             Dim bar As New CommandBar(Me, CStr(Name))
             _bars.Add(bar)
-            Version += 1
             Return bar
         End Function
 
         Friend Sub Remove(ByVal bar As CommandBar)
             _bars.Remove(bar)
-            Version += 1
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -44,7 +37,6 @@ Namespace Microsoft.Office.Core
 
     Public Class CommandBar
         Private ReadOnly _owner As CommandBars
-        Private _visible As Boolean
 
         Friend Sub New(ByVal owner As CommandBars, ByVal name As String)
             _owner = owner
@@ -55,16 +47,7 @@ Namespace Microsoft.Office.Core
         Public ReadOnly Property Name As String
         Public ReadOnly Property Controls As CommandBarControls
         Public Property Position As MsoBarPosition
-
         Public Property Visible As Boolean
-            Get
-                Return _visible
-            End Get
-            Set(ByVal value As Boolean)
-                _visible = value
-                CommandBars.Version += 1
-            End Set
-        End Property
 
         Public Sub Delete()
             _owner.Remove(Me)
@@ -84,7 +67,6 @@ Namespace Microsoft.Office.Core
                 control = New CommandBarButton(Me)
             End If
             _controls.Add(control)
-            CommandBars.Version += 1
             Return control
         End Function
 
@@ -96,7 +78,6 @@ Namespace Microsoft.Office.Core
 
         Friend Sub Remove(ByVal control As CommandBarControl)
             _controls.Remove(control)
-            CommandBars.Version += 1
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -106,56 +87,16 @@ Namespace Microsoft.Office.Core
 
     Public MustInherit Class CommandBarControl
         Private ReadOnly _parent As CommandBarControls
-        Private _caption As String = ""
-        Private _enabled As Boolean = True
-        Private _visible As Boolean = True
-        Private _beginGroup As Boolean
 
         Friend Sub New(ByVal parent As CommandBarControls)
             _parent = parent
         End Sub
 
         Public Property Tag As String = ""
-
-        Public Property Caption As String
-            Get
-                Return _caption
-            End Get
-            Set(ByVal value As String)
-                _caption = value
-                CommandBars.Version += 1
-            End Set
-        End Property
-
-        Public Property Enabled As Boolean
-            Get
-                Return _enabled
-            End Get
-            Set(ByVal value As Boolean)
-                _enabled = value
-                CommandBars.Version += 1
-            End Set
-        End Property
-
-        Public Property Visible As Boolean
-            Get
-                Return _visible
-            End Get
-            Set(ByVal value As Boolean)
-                _visible = value
-                CommandBars.Version += 1
-            End Set
-        End Property
-
+        Public Property Caption As String = ""
+        Public Property Enabled As Boolean = True
+        Public Property Visible As Boolean = True
         Public Property BeginGroup As Boolean
-            Get
-                Return _beginGroup
-            End Get
-            Set(ByVal value As Boolean)
-                _beginGroup = value
-                CommandBars.Version += 1
-            End Set
-        End Property
 
         Public Sub Delete()
             _parent.Remove(Me)

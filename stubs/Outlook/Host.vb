@@ -68,7 +68,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Private ReadOnly _calendar As New ListBox With {.Dock = DockStyle.Fill}
         Private ReadOnly _sentItems As New ListBox With {.Dock = DockStyle.Fill}
         Private WithEvents _timer As New Timer With {.Interval = 250, .Enabled = True}
-        Private _shownVersion As Integer = -1
+        Private _shownBars As String
 
         Public Sub New(ByVal outlook As Application, ByVal loaded As AddIn)
             _outlook = outlook
@@ -88,16 +88,26 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
 
         Private Sub ShowChanges() Handles _timer.Tick
-            If _shownVersion <> CommandBars.Version Then
-                _shownVersion = CommandBars.Version
+            Dim bars As CommandBar() = _outlook.ActiveExplorer().CommandBars.Cast(Of CommandBar)().Where(Function(b) b.Visible).ToArray()
+            Dim shown As String = String.Join("|", bars.Select(Function(b) b.Name & State(b.Controls)))
+            If shown <> _shownBars Then
+                _shownBars = shown
                 _bars.Controls.Clear()
-                For Each bar As CommandBar In _outlook.ActiveExplorer().CommandBars
-                    If bar.Visible Then _bars.Controls.Add(ToStrip(bar))
+                For Each bar As CommandBar In bars
+                    _bars.Controls.Add(ToStrip(bar))
                 Next
             End If
             ShowFolder(_calendar, OlDefaultFolders.olFolderCalendar)
             ShowFolder(_sentItems, OlDefaultFolders.olFolderSentMail)
         End Sub
+
+        ''' <summary>
+        ''' What the window shows of the controls, to tell when to show them again.
+        ''' </summary>
+        Private Shared Function State(ByVal controls As CommandBarControls) As String
+            Return String.Join(",", controls.Cast(Of CommandBarControl)().Select(Function(c) c.Caption & c.Enabled & c.Visible & c.BeginGroup &
+                If(TypeOf c Is CommandBarPopup, "(" & State(CType(c, CommandBarPopup).Controls) & ")", "")))
+        End Function
 
         Private Function ToStrip(ByVal bar As CommandBar) As ToolStrip
             Dim strip As New ToolStrip With {.Dock = DockStyle.None, .GripStyle = ToolStripGripStyle.Hidden}

@@ -75,8 +75,8 @@ Namespace Microsoft.Office.Interop.Outlook
 
     Public Class [NameSpace]
         Private ReadOnly _folders As New Dictionary(Of OlDefaultFolders, MAPIFolder) From {
-            {OlDefaultFolders.olFolderCalendar, New MAPIFolder("Calendar")},
-            {OlDefaultFolders.olFolderSentMail, New MAPIFolder("Sent Items")}}
+            {OlDefaultFolders.olFolderCalendar, New MAPIFolder()},
+            {OlDefaultFolders.olFolderSentMail, New MAPIFolder()}}
 
         ''' <summary>
         ''' The stand-in profile's user: the address comes from OUTLOOK_USER_ADDRESS.
@@ -125,11 +125,6 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class MAPIFolder
-        Friend Sub New(ByVal name As String)
-            Me.Name = name
-        End Sub
-
-        Public ReadOnly Property Name As String
         Public ReadOnly Property Items As New Items()
     End Class
 

@@ -22,8 +22,7 @@ Public Class PagesTests
 
     <Fact>
     Public Sub ManageAccountHandsThePortalAddressOver()
-        ELDALIOModule.strPass = "secret"
-        Dim started As New StartedAddIn("carol", ELDALIOModule.encryptPWD().Split(Chr(0))(0))
+        Dim started As New StartedAddIn("carol", "0A1B2C")
 
         started.Button("Manage Account").Execute()
 

@@ -134,7 +134,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Private ReadOnly _items As New List(Of Object)
 
         Public Event ItemAdd(ByVal Item As Object)
-        Public Event ItemChange(ByVal Item As Object)
 
         ''' <summary>
         ''' Takes the filter the add-in writes: @SQL="...property set.../Name" ='value', with single
@@ -153,15 +152,12 @@ Namespace Microsoft.Office.Interop.Outlook
         End Function
 
         ''' <summary>
-        ''' Stores a new item (raising ItemAdd) or, for one already here, raises ItemChange.
+        ''' Stores an item that is not here yet, raising ItemAdd.
         ''' </summary>
         Friend Sub Put(ByVal item As Object)
-            If _items.Contains(item) Then
-                RaiseEvent ItemChange(item)
-            Else
-                _items.Add(item)
-                RaiseEvent ItemAdd(item)
-            End If
+            If _items.Contains(item) Then Return
+            _items.Add(item)
+            RaiseEvent ItemAdd(item)
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator

@@ -156,9 +156,10 @@ Public Class frmOptions
             If _info.Password.Trim().Length > 0 Then
                 strPass = _info.Password.Trim()
                 strDecPass = decryptPWD()
-                _info.Password = strDecPass.Trim()
             End If
-            txtPassword.Text = _info.Password.Trim()
+            ' The decrypted password goes to the text box only: _info keeps the encrypted one, so
+            ' saving the loaded settings never writes it in plain text.
+            txtPassword.Text = strDecPass.Trim()
             chkTollFree.Checked = _info.UseTollFree
             Return True
         Catch ex As Exception

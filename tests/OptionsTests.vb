@@ -79,6 +79,7 @@ Public Class OptionsTests
         Dim started As New StartedAddIn()
         Dim dialogs As New Dialogs()
         Dim shown As String() = Nothing
+        Dim kept As String = Nothing
         LogIn(dialogs, "bob", "bob-pass2")
         dialogs.AnswerMessage(DialogResult.OK)
         dialogs.Answer(Of frmOptions)(Sub(f) f.btnApply.PerformClick())
@@ -86,6 +87,7 @@ Public Class OptionsTests
 
         dialogs.Answer(Of frmOptions)(Sub(f)
                                           shown = {f.txtUsername.Text, f.txtPassword.Text, f.chkTollFree.Checked.ToString()}
+                                          kept = CType(GetType(frmOptions).GetField("_info", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), frmOptions.UserConfig).Password
                                           f.btnLogin.PerformClick()
                                       End Sub)
         dialogs.AnswerMessage(DialogResult.OK)
@@ -93,6 +95,8 @@ Public Class OptionsTests
         dialogs.Run(Sub() started.Button("Options").Execute())
 
         Assert.Equal({"bob", "bob-pass2", "False"}, shown)
+        ' The settings the dialog saves keep the password encrypted while it shows it decrypted.
+        Assert.Equal(Encrypted("bob-pass2"), kept)
         Assert.Equal({Received, Received}, dialogs.Messages)
         Dim saved As New IniFile(started.SettingsFile, True)
         Assert.Equal("US 1 (555) 010-0142 x12", saved.GetKey("Includenumbers", "Data").Value)

@@ -497,9 +497,13 @@ Partial Public Class ThisAddIn
         ' Without the registry key, every button except Options is disabled.
         ' SetELDALIOButtons turns them back on.
         If Not IsELDALIORegExist() Then
-            Me._manageAccountBtn.Enabled = False
-            Me._scheduleConferenceBtn.Enabled = False
-            Me._aboutBtn.Enabled = False
+            ' The schedule button is created last, so it is Nothing when the toolbar could not
+            ' be built, and there is no button to disable.
+            If Not Me._scheduleConferenceBtn Is Nothing Then
+                Me._manageAccountBtn.Enabled = False
+                Me._scheduleConferenceBtn.Enabled = False
+                Me._aboutBtn.Enabled = False
+            End If
         Else
             ' On each startup the registry credentials overwrite the ones in the settings
             ' file. GetValue returns Nothing for a missing name, and ToString on Nothing
@@ -1016,8 +1020,7 @@ Partial Public Class ThisAddIn
                 tmpWaitingDialog.Label1.Refresh()
                 ' The fourth argument marks the bar Temporary, so Office does not keep it
                 ' between sessions. If no explorer is open this call throws. The Controls.Add
-                ' below then fails into the outer Catch, leaving the buttons Nothing and the
-                ' wait dialog open.
+                ' below then fails into the outer Catch, leaving the buttons Nothing.
                 _eldalioToolbar = Application.ActiveExplorer.CommandBars.Add("ELDALIO Toolbar", , , True)
                 _eldalioToolbar.Position = MsoBarPosition.msoBarTop
                 _eldalioToolbar.Visible = True
@@ -1101,6 +1104,7 @@ Partial Public Class ThisAddIn
             End If
         Catch ex As Exception
             AddTrace("Can not initiate main Application - " & ex.Message)
+            If Not tmpWaitingDialog Is Nothing Then tmpWaitingDialog.Close()
         End Try
     End Sub
 

@@ -30,6 +30,21 @@ Public Class AddInTests
     End Sub
 
     <Fact>
+    Public Sub LoadWithoutAnExplorerReportsTheToolbarErrorAndStillStarts()
+        Dim started As New StartedAddIn()
+        Microsoft.Office.Interop.Outlook.Host.Unload(started.Outlook, started.AddIn)
+        Dim dialogs As New Dialogs()
+        dialogs.AnswerMessage(DialogResult.OK)
+
+        dialogs.Run(Sub() StartedAddIn.Load(started.Outlook))
+
+        Assert.StartsWith("Exception while Creating toolbar - ", dialogs.Messages.Single())
+        Dim reloaded As String = started.Log().Split({"Shut down application End"}, StringSplitOptions.None).Last()
+        Assert.Contains("Explorer can not be initialized", reloaded)
+        Assert.Contains("Starting Application End", reloaded)
+    End Sub
+
+    <Fact>
     Public Sub UnloadRemovesTheToolbarAndItsControls()
         Dim started As New StartedAddIn()
         Dim toolbar As CommandBar = started.Toolbar()

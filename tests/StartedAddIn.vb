@@ -9,6 +9,7 @@ Imports Microsoft.Win32
 ''' </summary>
 Friend Class StartedAddIn
     Public ReadOnly Outlook As New Microsoft.Office.Interop.Outlook.Application()
+    Private ReadOnly _bars As CommandBars = Outlook.ActiveExplorer().CommandBars
     Public ReadOnly AddIn As ThisAddIn
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
 
@@ -22,11 +23,18 @@ Friend Class StartedAddIn
             key.SetValue("Password", password)
         End If
         If settings IsNot Nothing Then File.WriteAllText(SettingsFile, settings)
+        AddIn = Load(Outlook)
+    End Sub
+
+    ''' <summary>
+    ''' Loads the add-in into this stand-in Outlook through the stand-in's own loader.
+    ''' </summary>
+    Public Shared Function Load(ByVal outlook As Microsoft.Office.Interop.Outlook.Application) As ThisAddIn
         ' The host gives every load a new application domain; here the write-once Globals.ThisAddIn
         ' is emptied instead.
         GetType(Globals).GetField("_ThisAddIn", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        AddIn = CType(Microsoft.Office.Interop.Outlook.Host.LoadAddIn(GetType(ThisAddIn).Assembly.Location, Outlook), ThisAddIn)
-    End Sub
+        Return CType(Microsoft.Office.Interop.Outlook.Host.LoadAddIn(GetType(ThisAddIn).Assembly.Location, outlook), ThisAddIn)
+    End Function
 
     Public ReadOnly Property SettingsFile As String
         Get
@@ -39,7 +47,7 @@ Friend Class StartedAddIn
     End Function
 
     Public Function Toolbar() As CommandBar
-        Return Outlook.ActiveExplorer().CommandBars.Cast(Of CommandBar)().FirstOrDefault(Function(b) b.Name = "ELDALIO Toolbar")
+        Return _bars.Cast(Of CommandBar)().FirstOrDefault(Function(b) b.Name = "ELDALIO Toolbar")
     End Function
 
     ''' <summary>

@@ -49,8 +49,11 @@ Namespace Microsoft.Office.Interop.Outlook
         Public ReadOnly Property Session As [NameSpace]
         Public ReadOnly Property Inspectors As New Inspectors()
 
+        ''' <summary>
+        ''' The explorer, or Nothing once it is closed, as when Outlook runs with no explorer open.
+        ''' </summary>
         Public Function ActiveExplorer() As Explorer
-            Return _explorer
+            Return If(_explorer.Closed, Nothing, _explorer)
         End Function
 
         Public Function ActiveInspector() As Inspector
@@ -103,7 +106,10 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
 
+        Friend Closed As Boolean
+
         Friend Sub RaiseClose()
+            Closed = True
             RaiseEvent Close()
         End Sub
     End Class

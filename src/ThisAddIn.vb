@@ -412,13 +412,14 @@ Partial Public Class ThisAddIn
         End Property
 
         ''' <summary>
-        ''' Unlike IniConfig.UseTollFree, there is no empty check or Try here. CBool of empty or
-        ''' non-boolean text throws to the caller, and the template writes an empty UseTollFree.
+        ''' An empty UseTollFree, as the template writes it, keeps the last value read (False at
+        ''' first). Unlike IniConfig.UseTollFree there is no Try here: CBool of non-boolean text
+        ''' throws to the caller.
         ''' </summary>
         Public Property UseTollFree() As Boolean
             Get
                 _key = _myIni.GetKey("UseTollFree", "Meeting Info")
-                If Not _key Is Nothing Then
+                If Not _key Is Nothing AndAlso _key.Value.Trim.Length > 0 Then
                     _useTollFree = CBool(_key.Value.Trim)
                 End If
                 Return _useTollFree
@@ -953,9 +954,9 @@ Partial Public Class ThisAddIn
 
                 If ((UserName.Trim.Length <> 0) And (Password.Trim.Length <> 0)) Then
                     ' Left keeps the text before the first Chr(0). If there is no Chr(0),
-                    ' InStr returns 0, Left gets -1 and throws, and the Catch below only
-                    ' traces it.
-                    str = "https://www.callportal.example/logon.jsp?login=" & UserName.Trim & "&password=" & Left(Password, InStr(Password, Chr(0), CompareMethod.Binary) - 1) & "&goto=make_payments.jsp?origin=olplugin"
+                    ' InStr returns 0, Left gets -1 and throws, and the Catch below traces it
+                    ' and tells the user.
+                    str = "https://www.callportal.example/logon.jsp?login=" & Uri.EscapeDataString(UserName.Trim) & "&password=" & Uri.EscapeDataString(Left(Password, InStr(Password, Chr(0), CompareMethod.Binary) - 1)) & "&goto=make_payments.jsp?origin=olplugin"
                     System.Diagnostics.Process.Start(str)
                 Else
                     MsgBox("Please check User Name and Password" & vbCrLf & "Manage RenveRia Account -> Option ")
@@ -964,8 +965,8 @@ Partial Public Class ThisAddIn
 
 
         Catch ex As Exception
-            ' Errors here are traced only. The user sees no message.
             AddTrace("Error while _manageAccountBtn_Click : " & ex.Message.ToString)
+            MsgBox("Error while opening Manage Account : " & ex.Message)
         Finally
         End Try
 
@@ -977,6 +978,7 @@ Partial Public Class ThisAddIn
         ' A new form is created for every click. ShowDialog blocks until the form closes.
         _frmOptions = New frmOptions
         _frmOptions.ShowDialog()
+        _frmOptions.Dispose()
     End Sub
 
 
@@ -1308,7 +1310,7 @@ Partial Public Class ThisAddIn
 
         Try
             If (((Item.class = Outlook.OlObjectClass.olMeetingCancellation) _
-                Or Outlook.OlObjectClass.olMeetingRequest)) Then
+                Or (Item.class = Outlook.OlObjectClass.olMeetingRequest))) Then
                 _prop = Item.UserProperties.Find("CustomId")
                 If Not _prop Is Nothing Then
                     _objFolder = Application.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar)

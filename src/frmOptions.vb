@@ -24,7 +24,7 @@ Public Class frmOptions
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
         Try
-            If txtUsername.Text.Trim.Length <= 0 And txtPassword.Text.Trim.Length <= 0 Then
+            If txtUsername.Text.Trim.Length <= 0 Or txtPassword.Text.Trim.Length <= 0 Then
                 MsgBox("Please enter username and password.", MsgBoxStyle.Information + MsgBoxStyle.SystemModal, Nothing)
                 Exit Sub
             End If
@@ -358,10 +358,10 @@ Public Class frmOptions
             Return objResponseStream
         Catch ex As Net.WebException
             AddTrace("Error : GetURLDataBin - " & ex.Message)
-            Return objResponseStream
+            Throw
         Catch ex As Exception
             AddTrace("Error : GetURLDataBin - " & ex.Message)
-            Return objResponseStream
+            Throw
         Finally
             If objWebRequest IsNot Nothing Then
                 objWebRequest = Nothing

@@ -23,11 +23,14 @@ Public Class PagesTests
     <Fact>
     Public Sub ManageAccountHandsThePortalAddressOver()
         Dim started As New StartedAddIn("carol", "0A1B2C")
+        Dim dialogs As New Dialogs()
+        dialogs.AnswerMessage(DialogResult.OK)
 
-        started.Button("Manage Account").Execute()
+        dialogs.Run(Sub() started.Button("Manage Account").Execute())
 
         ' Mono 6.8 cannot start an address (Process.Start fails to hand it to xdg-open), and the
-        ' add-in traces that failure: the portal address was built and handed over.
+        ' add-in reports that failure: the portal address was built and handed over.
+        Assert.Equal({"Error while opening Manage Account : Cannot find the specified file"}, dialogs.Messages)
         Assert.Contains("Error while _manageAccountBtn_Click : Cannot find the specified file", started.Log())
     End Sub
 

@@ -983,9 +983,9 @@ Partial Public Class ThisAddIn
 
 
     Private Sub _aboutBtn_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles _aboutBtn.Click
-        ' The last argument, 3, is SW_SHOWMAXIMIZED. Parameters and directory are empty strings, not
-        ' vbNullString, which Mono cannot pass through a Declare's ByVal String.
-        ShellExecute(0, "open", "http://www.addinvendor.example/about_us.jsp", "", "", 3)
+        ' Parameters and directory are empty strings, not vbNullString, which Mono cannot pass
+        ' through a Declare's ByVal String.
+        ShellExecute(0, "open", "http://www.addinvendor.example/about_us.jsp", "", "", SW_SHOWMAXIMIZED)
     End Sub
 
 

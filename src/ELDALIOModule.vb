@@ -91,10 +91,7 @@ Module ELDALIOModule
     ''' <remarks></remarks>
     Public Sub AddTrace(ByVal message As String)
         ' Thin wrapper over the logging singleton. The first call creates it and its folder.
-        Dim objTrace As TraceWriterEx = Nothing
-        objTrace = TraceWriterEx.GetInstance
-        objTrace.WriteLine(message)
-        objTrace = Nothing
+        TraceWriterEx.GetInstance.WriteLine(message)
     End Sub
     ''' <summary>
     ''' Write Error In Error Log
@@ -102,10 +99,7 @@ Module ELDALIOModule
     ''' <param name="ex">Exception</param>
     ''' <remarks></remarks>
     Public Sub AddTrace(ByVal ex As Exception)
-        Dim objTrace As TraceWriterEx = Nothing
-        objTrace = TraceWriterEx.GetInstance
-        objTrace.WriteLine(ex)
-        objTrace = Nothing
+        TraceWriterEx.GetInstance.WriteLine(ex)
     End Sub
     ''' <summary>
     ''' Write Error In Error Log
@@ -114,10 +108,7 @@ Module ELDALIOModule
     ''' <param name="customErrMsg">Custom Error Msg.</param>
     ''' <remarks></remarks>
     Public Sub AddTrace(ByVal ex As Exception, ByVal customErrMsg As String)
-        Dim objTrace As TraceWriterEx = Nothing
-        objTrace = TraceWriterEx.GetInstance
-        objTrace.WriteLine(ex, customErrMsg)
-        objTrace = Nothing
+        TraceWriterEx.GetInstance.WriteLine(ex, customErrMsg)
     End Sub
 
 #End Region

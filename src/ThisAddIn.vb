@@ -711,11 +711,7 @@ Partial Public Class ThisAddIn
     ''' </summary>
     Public Shared Function GetNumber(ByVal _number As String) As String
 
-        Dim tmp() As String = Nothing
-        Dim tmpCol() As String = Nothing
         Dim strNumber As String = ""
-        Dim inLen As Int16 = 0
-        Dim i As Int16 = 0
 
         For Each c As Char In _number.ToCharArray
             If IsNumeric(c) Then
@@ -965,7 +961,7 @@ Partial Public Class ThisAddIn
 
 
         Catch ex As Exception
-            AddTrace("Error while _manageAccountBtn_Click : " & ex.Message.ToString)
+            AddTrace("Error while _manageAccountBtn_Click : " & ex.Message)
             MsgBox("Error while opening Manage Account : " & ex.Message)
         Finally
         End Try
@@ -1260,7 +1256,6 @@ Partial Public Class ThisAddIn
     ''' carrying CustomId exists for _mySentItems_ItemAdd to find.
     ''' </summary>
     Private Sub OnSend(ByRef Cancel As Boolean)
-        Dim _isModified As Boolean = False
         Dim _meeting As Outlook.AppointmentItem
         Dim _enterProperty As Outlook.UserProperty
         Dim _sentProperty As Outlook.UserProperty
@@ -1306,7 +1301,6 @@ Partial Public Class ThisAddIn
         Dim _prop As Outlook.UserProperty
         Dim _find As String = ""
         Dim _status As Outlook.UserProperty
-        Dim _foundProp As Outlook.UserProperty
 
         Try
             If (((Item.class = Outlook.OlObjectClass.olMeetingCancellation) _
@@ -1336,7 +1330,6 @@ Partial Public Class ThisAddIn
         Finally
             _item = Nothing
             _status = Nothing
-            _foundProp = Nothing
             _prop = Nothing
             _objFolder = Nothing
             _find = Nothing

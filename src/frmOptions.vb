@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Net
-Imports System.Xml
 Imports LorriTro.IniConfigration
 
 Public Class frmOptions
@@ -336,15 +335,13 @@ Public Class frmOptions
     ''' <remarks></remarks>
     Public Function GetURLDataBin(ByVal URL As String, Optional ByRef UserName As String = "", Optional ByRef Password As String = "") As IO.Stream
 
-        Dim sWebURL As String = URL
         Dim objWebRequest As HttpWebRequest = Nothing
         Dim objWebResponse As HttpWebResponse = Nothing
         Dim objResponseStream As IO.Stream = Nothing
-        Dim objXMLDocument As New XmlDocument
         Dim oNwCreds As NetworkCredential
         Try
             ' Create the web request
-            objWebRequest = DirectCast(HttpWebRequest.Create(sWebURL), HttpWebRequest)
+            objWebRequest = DirectCast(HttpWebRequest.Create(URL), HttpWebRequest)
             ' Get response
             If Len(UserName) > 0 Then
                 oNwCreds = New NetworkCredential("YOUR_USERNAME", "YOUR_PASSWORD")
@@ -371,9 +368,6 @@ Public Class frmOptions
             End If
             If objResponseStream IsNot Nothing Then
                 objResponseStream = Nothing
-            End If
-            If objXMLDocument IsNot Nothing Then
-                objXMLDocument = Nothing
             End If
         End Try
     End Function

@@ -2,7 +2,7 @@
 ''' Wraps a List and raises Added, Removed or Cleared after each change. Replacing an item raises
 ''' Removed then Added. Clear raises only Cleared, never Removed for each item.
 ''' </summary>
-<Serializable()> Public Class [AppointmentCollection](Of T)
+<Serializable()> Public Class AppointmentCollection(Of T)
     Implements System.Collections.Generic.IList(Of T), IEvented(Of T), IDisposable
 
 #Region "Declarations"

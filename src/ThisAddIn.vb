@@ -40,7 +40,7 @@ Partial Public Class ThisAddIn
         Private _tollFreeNumber As String = ""
         Private _useTollFree As Boolean
         Private _confID As String = ""
-        Private _skypeNumer As String = ""
+        Private _skypeNumber As String = ""
         Private _confRoomNumber As String = ""
         Private _moderatorPin As String = ""
         Private _moderatorSkypeNumber As String = ""
@@ -202,23 +202,23 @@ Partial Public Class ThisAddIn
             Get
                 _key = _myIni.GetKey("SkypeNumer", "Meeting Info")
                 If Not _key Is Nothing Then
-                    _skypeNumer = _key.Value.Trim
+                    _skypeNumber = _key.Value.Trim
                 End If
-                Return _skypeNumer
+                Return _skypeNumber
             End Get
         End Property
 
         ''' <summary>
-        ''' Shares the _skypeNumer backing field with SkypeNumber, so the last read of either
+        ''' Shares the _skypeNumber backing field with SkypeNumber, so the last read of either
         ''' property leaves its value in that field.
         ''' </summary>
         Public ReadOnly Property SkypePrefix As String
             Get
                 _key = _myIni.GetKey("SkypePrefix", "Meeting Info")
                 If Not _key Is Nothing Then
-                    _skypeNumer = _key.Value.Trim
+                    _skypeNumber = _key.Value.Trim
                 End If
-                Return _skypeNumer
+                Return _skypeNumber
             End Get
         End Property
 

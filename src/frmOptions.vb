@@ -210,32 +210,32 @@ Public Class frmOptions
                 Dim strSkyprefix As String = ""
                 Dim strincludenumber As String = ""
                 Dim strExcludnumber As String = ""
-                Dim [oR] As DataRow
+                Dim row As DataRow
                 If _dataSet.Tables.Contains("PARAMETERS") Then
                     strPasscode = _dataSet.Tables("PARAMETERS").Rows(0)!passcode
                     strHostId = _dataSet.Tables("PARAMETERS").Rows(0)!hostid
                     strSkyprefix = _dataSet.Tables("PARAMETERS").Rows(0)!skype_prefix
                     If _dataSet.Tables.Contains("includenumber") = False Then strincludenumber = _dataSet.Tables("PARAMETERS").Rows(0)!includenumber
                     If _dataSet.Tables.Contains("includenumber") Then
-                        For Each [oR] In _dataSet.Tables("includenumber").Rows
-                            strincludenumber += [oR](0) & ", "
+                        For Each row In _dataSet.Tables("includenumber").Rows
+                            strincludenumber += row(0) & ", "
                         Next
                     End If
                     If _dataSet.Tables.Contains("excludenumber") = False Then strExcludnumber = _dataSet.Tables("PARAMETERS").Rows(0)!excludenumber
                     If _dataSet.Tables.Contains("excludenumber") Then
-                        For Each [oR] In _dataSet.Tables("excludenumber").Rows
-                            strExcludnumber += [oR](0) & ", "
+                        For Each row In _dataSet.Tables("excludenumber").Rows
+                            strExcludnumber += row(0) & ", "
                         Next
                     End If
                 Else
                     If _dataSet.Tables.Contains("includenumber") Then
-                        For Each [oR] In _dataSet.Tables("includenumber").Rows
-                            strincludenumber += [oR](0) & ", "
+                        For Each row In _dataSet.Tables("includenumber").Rows
+                            strincludenumber += row(0) & ", "
                         Next
                     End If
                     If _dataSet.Tables.Contains("excludenumber") Then
-                        For Each [oR] In _dataSet.Tables("excludenumber").Rows
-                            strExcludnumber += [oR](0) & ", "
+                        For Each row In _dataSet.Tables("excludenumber").Rows
+                            strExcludnumber += row(0) & ", "
                         Next
                     End If
                 End If
